@@ -76,7 +76,7 @@ Public Class MainForm
         PowerUps.RemoveAll(Function(p) p.Y > ClientSize.Height)
 
         For Each b In Bullets.ToList()
-            Dim hit = Enemies.Find(Function(foe) foe.Bounds.IntersectsWith(b.Bounds))
+            Dim hit As Enemy = Enemies.Find(Function(foe) foe.Bounds.IntersectsWith(b.Bounds))
             If hit IsNot Nothing Then
                 Bullets.Remove(b)
                 Enemies.Remove(hit)
