@@ -15,6 +15,9 @@ Public Class Enemy
     ' For simple "AI" variation (not used in collision)
     Public Property Seed As Integer
 
+    ' One shared label font, so a draw makes no new GDI font that is never disposed.
+    Private Shared labelFont As New Font("Consolas", 10, FontStyle.Bold)
+
     Public Sub New(ByVal x As Integer, ByVal y As Integer, ByVal speed As Integer)
         Me.X = x
         Me.Y = y
@@ -40,6 +43,6 @@ Public Class Enemy
         g.DrawRectangle(Pens.Black, X, Y, Width, Height)
 
         ' Label
-        g.DrawString("EN", New Font("Consolas", 10, FontStyle.Bold), Brushes.Black, X + 6, Y + 14)
+        g.DrawString("EN", labelFont, Brushes.Black, X + 6, Y + 14)
     End Sub
 End Class

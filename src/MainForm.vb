@@ -113,7 +113,9 @@ Public Class MainForm
         Player.Draw(g)
         g.DrawString("Lives: " & Player.Lives, Font, Brushes.Black, 8, 8)
         If Player.Lives <= 0 Then
-            g.DrawString("GAME OVER", New Font(Font.FontFamily, 28, FontStyle.Bold), Brushes.Red, 120, 280)
+            Using big As New Font(Font.FontFamily, 28, FontStyle.Bold)
+                g.DrawString("GAME OVER", big, Brushes.Red, 120, 280)
+            End Using
         End If
     End Sub
 End Class

@@ -24,6 +24,9 @@ Public Class PowerUp
     ''' </summary>
     Private Shared rnd As New Random()
 
+    ' One shared label font, so a draw makes no new GDI font that is never disposed.
+    Private Shared labelFont As New Font("Consolas", 8, FontStyle.Bold)
+
     Public Sub New(ByVal x As Integer, ByVal y As Integer)
         Me.X = x
         Me.Y = y
@@ -51,13 +54,13 @@ Public Class PowerUp
         Select Case Type
             Case PowerUpType.ExtraLife
                 g.FillEllipse(Brushes.Pink, X, Y, Width, Height)
-                g.DrawString("+1", New Font("Consolas", 8, FontStyle.Bold), Brushes.White, X + 4, Y + 6)
+                g.DrawString("+1", labelFont, Brushes.White, X + 4, Y + 6)
             Case PowerUpType.RapidFire
                 g.FillEllipse(Brushes.LimeGreen, X, Y, Width, Height)
-                g.DrawString("RF", New Font("Consolas", 8, FontStyle.Bold), Brushes.Black, X + 4, Y + 6)
+                g.DrawString("RF", labelFont, Brushes.Black, X + 4, Y + 6)
             Case PowerUpType.Shield
                 g.FillEllipse(Brushes.Cyan, X, Y, Width, Height)
-                g.DrawString("SH", New Font("Consolas", 8, FontStyle.Bold), Brushes.Black, X + 4, Y + 6)
+                g.DrawString("SH", labelFont, Brushes.Black, X + 4, Y + 6)
         End Select
 
         ' Every type gets the outline, and a Type outside the three cases gets only this outline.
